@@ -1,0 +1,45 @@
+using System;
+using System.Runtime.Remoting;
+using System.Runtime.Remoting.Channels;
+using System.Runtime.Remoting.Channels.Ipc;
+
+namespace ipclib
+{
+    /// <summary>
+    /// Connects to the object the server publishes; the port name and object URI must match the
+    /// ones used in IpcServer.
+    /// </summary>
+    public class IpcClient
+    {
+        [global::System.Diagnostics.DebuggerBrowsable(global::System.Diagnostics.DebuggerBrowsableState.Never)]
+        private IpcSharedObject _SharedObject;
+
+        private IpcClientChannel _channel;
+
+        public IpcSharedObject SharedObject
+        {
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            get
+            {
+                return _SharedObject;
+            }
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            set
+            {
+                _SharedObject = value;
+            }
+        }
+
+        public IpcClient()
+        {
+            _channel = new IpcClientChannel();
+            // Registration with ensureSecurity true asks for a secured channel, so it has to match
+            // the server's setting.
+            ChannelServices.RegisterChannel(_channel, true);
+
+            // GetObject only builds a proxy; nothing contacts the server until the first call, so
+            // a missing server shows up then, not here.
+            _SharedObject = Activator.GetObject(typeof(IpcSharedObject), string.Format("ipc://{0}/{1}", "sd_srv", "sd_cli")) as IpcSharedObject;
+        }
+    }
+}

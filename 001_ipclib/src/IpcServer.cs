@@ -1,0 +1,48 @@
+using System.Collections;
+using System.Runtime.Remoting;
+using System.Runtime.Remoting.Channels;
+using System.Runtime.Remoting.Channels.Ipc;
+using System.Security.Principal;
+
+namespace ipclib
+{
+    public class IpcServer
+    {
+        [global::System.Diagnostics.DebuggerBrowsable(global::System.Diagnostics.DebuggerBrowsableState.Never)]
+        private IpcSharedObject _SharedObject;
+
+        private IpcServerChannel _channel;
+
+        public IpcSharedObject SharedObject
+        {
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            get
+            {
+                return _SharedObject;
+            }
+            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
+            set
+            {
+                _SharedObject = value;
+            }
+        }
+
+        public IpcServer()
+        {
+            var properties = new Hashtable();
+            properties["portName"] = "sd_srv";
+            // Only the account running the server may connect, so the client must run as the same
+            // user.
+            properties["authorizedGroup"] = WindowsIdentity.GetCurrent().Name;
+            _channel = new IpcServerChannel(properties, null);
+            // Registering a second channel with the same name in one process throws, so only one
+            // server may be built per process.
+            ChannelServices.RegisterChannel(_channel, true);
+
+            _SharedObject = new IpcSharedObject();
+            // Publishes this single instance under the URI "sd_cli"; every client shares it, and
+            // any events raised run in the server process.
+            RemotingServices.Marshal(_SharedObject, "sd_cli", typeof(IpcSharedObject));
+        }
+    }
+}
