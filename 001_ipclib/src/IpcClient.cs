@@ -33,9 +33,10 @@ namespace ipclib
         public IpcClient()
         {
             _channel = new IpcClientChannel();
-            // Registration with ensureSecurity true asks for a secured channel, so it has to match
-            // the server's setting.
-            ChannelServices.RegisterChannel(_channel, true);
+            // Registration asks for a secured channel where the channel can be secured (on .NET), so
+            // it has to match the server's setting; Mono's Ipc channels are not ISecurableChannel
+            // and register only without it.
+            ChannelServices.RegisterChannel(_channel, (object)_channel is ISecurableChannel);
 
             // GetObject only builds a proxy; nothing contacts the server until the first call, so
             // a missing server shows up then, not here.

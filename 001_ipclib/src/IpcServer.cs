@@ -36,8 +36,9 @@ namespace ipclib
             properties["authorizedGroup"] = WindowsIdentity.GetCurrent().Name;
             _channel = new IpcServerChannel(properties, null);
             // Registering a second channel with the same name in one process throws, so only one
-            // server may be built per process.
-            ChannelServices.RegisterChannel(_channel, true);
+            // server may be built per process. Security is asked for where the channel can be
+            // secured (on .NET); Mono's Ipc channels are not ISecurableChannel.
+            ChannelServices.RegisterChannel(_channel, (object)_channel is ISecurableChannel);
 
             _SharedObject = new IpcSharedObject();
             // Publishes this single instance under the URI "sd_cli"; every client shares it, and

@@ -36,6 +36,7 @@ Module Program
 	Private sw As New Stopwatch()
 
 	Private downloadClient As WebClientEx = Nothing
+	Private Timer1 As New System.Timers.Timer(1000)
 	Private statuscode As Integer = 0
 	''' <summary>
 	''' Kept as text because getnum_1 returns text; numeric values assigned elsewhere are converted
@@ -377,6 +378,8 @@ Module Program
 		' process.
 		downloadClient.DownloadFileAsync(uri, file)
 		statuscode = 3
+		AddHandler Timer1.Elapsed, AddressOf Timer1Tick
+		Timer1.Start()
   End Sub
 
 	Private Sub downloadClient_DownloadProgressChanged(sender As Object, e As System.Net.DownloadProgressChangedEventArgs)
@@ -385,7 +388,8 @@ Module Program
 	End Sub
 	
 	Private Sub downloadClient_DownloadFileCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs)
-		If e.Error IsNot Nothing Then
+		' A cancelled download also carries the abort as its Error, so Cancelled is tested first.
+		If e.Error IsNot Nothing AndAlso Not e.Cancelled Then
 			Debug.Print("エラー:{0}", e.Error.Message)
 			applogput(string.Format("エラー:{0}", e.Error.Message))
 			Debug.Print("スタックトレース:{0}", e.Error.StackTrace)

@@ -11,9 +11,9 @@ Public Partial Class MainForm
      Private filepath as String = "out.txt"
 	Dim moduleDir As String = "sedori_tool_module"
 	Dim appdir As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\" & moduleDir
-	Dim singlefile As String = appdir & "sd_mod_sv.lock"
+	Dim singlefile As String = appdir & "\sd_mod_sv.lock"
     Private single_sw as StreamWriter
-    Dim navilockFile As String = appdir & "navigate.lock"
+    Dim navilockFile As String = appdir & "\navigate.lock"
     Private navilock_sw as StreamWriter
     
     
