@@ -2,8 +2,11 @@ Public Class SdModComTests
     Private ReadOnly dir As String = NewDir()
     Private ReadOnly file As String = Path.Combine(dir, "page.html")
 
-    Private Function Download(args As String) As String
-        RunInTerminal(String.Format("sd_mod_com {0} {1} {2}", args.Split(" "c)(0), file, String.Join(" ", args.Split(" "c).Skip(1))))
+    ''' <summary>
+    ''' Runs sd_mod_com URL FILE and the rest of the arguments; returns FILE.status.
+    ''' </summary>
+    Private Function Download(url As String, rest As String) As String
+        RunInTerminal(String.Format("sd_mod_com {0} {1} {2}", url, file, rest))
         Return IO.File.ReadAllText(file & ".status")
     End Function
 
@@ -30,19 +33,19 @@ Public Class SdModComTests
 
     <Fact>
     Sub PlainDownloadSavesThePage()
-        Assert.Equal("4", Download(Base & "one 10"))
+        Assert.Equal("4", Download(Base & "one", "10"))
         Assert.Contains("<body>/one</body>", IO.File.ReadAllText(file))
     End Sub
 
     <Fact>
     Sub HttpErrorWritesItsCodeAndStatus5()
-        Assert.Equal("5", Download(Base & "404 10"))
+        Assert.Equal("5", Download(Base & "404", "10"))
         Assert.Equal("404", IO.File.ReadAllText(file & ".err"))
     End Sub
 
     <Fact>
     Sub ServerSlowerThanTheTimeoutEndsWithStatus5()
-        Assert.Equal("5", Download(Base & "slow 1"))
+        Assert.Equal("5", Download(Base & "slow", "1"))
         Assert.False(IO.File.Exists(file & ".err"))
     End Sub
 
@@ -50,32 +53,32 @@ Public Class SdModComTests
     Sub CookieFileAndUserAgentFollowTheArguments()
         Dim cookieFile As String = Path.Combine(dir, "cookie.txt")
         IO.File.WriteAllText(cookieFile, "sess=abc")
-        Download(String.Format("{0}echo 10 {1}/log.txt {2} true", Base, dir, cookieFile))
+        Download(Base & "echo", String.Format("10 {0}/log.txt {1} true", dir, cookieFile))
         Assert.Contains("Cookie=sess=abc" & vbLf & "UA=Mozilla/4.0" & vbLf, IO.File.ReadAllText(file))
-        Download(String.Format("{0}echo 10 {1}/log.txt skip skip", Base, dir))
+        Download(Base & "echo", "10 " & dir & "/log.txt skip skip")
         Assert.Contains("Cookie=" & vbLf & "UA=" & vbLf, IO.File.ReadAllText(file))
     End Sub
 
     <Fact>
     Sub NetoffThroughTheProxyCarriesR18flg()
-        Assert.Equal("4", Download(String.Format("http://www.netoff.co.jp/echo 10 {0}/log.txt {0}/missing.txt true {1}", dir, Base)))
+        Assert.Equal("4", Download("http://www.netoff.co.jp/echo", String.Format("10 {0}/log.txt {0}/missing.txt true {1}", dir, Base)))
         Assert.Contains("Cookie=r18flg=1" & vbLf & "UA=Mozilla/4.0" & vbLf & "Url=http://www.netoff.co.jp", IO.File.ReadAllText(file))
     End Sub
 
     <Fact>
     Sub HiddenBrowserSavesThePage()
-        Assert.Equal("4", Download("__webb__" & Base & "two 10"))
+        Assert.Equal("4", Download("__webb__" & Base & "two", "10"))
         Assert.Contains("<body>/two</body>", IO.File.ReadAllText(file))
     End Sub
 
     <Fact>
     Sub HiddenBrowserOnAnErrorPageGivesStatus6()
-        Assert.Equal("6", Download("__webb__http://127.0.0.1:1/ 10"))
+        Assert.Equal("6", Download("__webb__http://127.0.0.1:1/", "10"))
     End Sub
 
     <Fact>
     Sub BrowserServerSavesThePageSentOverIpc()
-        Assert.Equal("4", Download("__webk__" & Base & "slow 20"))
+        Assert.Equal("4", Download("__webk__" & Base & "slow", "20"))
         Assert.Contains("<body>/slow</body>", IO.File.ReadAllText(file))
     End Sub
 End Class
