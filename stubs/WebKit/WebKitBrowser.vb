@@ -52,7 +52,7 @@ Public Class WebKitBrowser
                 End If
                 client = Nothing
                 If e.Error IsNot Nothing Then
-                    RaiseEvent [Error](Me, New WebKitBrowserErrorEventArgs(e.Error.Message))
+                    RaiseEvent [Error](Me, New WebKitBrowserErrorEventArgs())
                     Return
                 End If
                 Url = CType(e.UserState, Uri)
@@ -66,12 +66,6 @@ End Class
 
 Public Class WebKitBrowserErrorEventArgs
     Inherits EventArgs
-
-    Public ReadOnly Property Description As String
-
-    Public Sub New(description As String)
-        Me.Description = description
-    End Sub
 End Class
 
 Public Class FileDownloadBeginEventArgs
