@@ -49,7 +49,10 @@ Public Module Helpers
                 body = "<html><head><title>adult</title></head><body><a href=""javascript:adultAgree()"">OK</a></body></html>"
             Case "/login"
                 res.AppendHeader("Set-Cookie", "login=1")
-                body = "<html><head><title>ログイン</title></head><body></body></html>"
+                body = "<html><head><title>ログイン</title></head><body><a href=""javascript:adultAgree()"">OK</a></body></html>"
+            Case "/"
+                res.AppendHeader("Set-Cookie", "top=1")
+                body = "<html><head><title>セブンネットショッピング top</title></head><body></body></html>"
             Case "/dvd/adult/"
                 res.AppendHeader("Set-Cookie", "cat=1")
         End Select

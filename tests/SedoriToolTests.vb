@@ -41,6 +41,15 @@ Public Class SedoriToolTests
     End Sub
 
     <Fact>
+    Sub LoginFormAgreesByItselfOnTheTopPage()
+        Using f As New loginForm()
+            f.seturl("http://www.7netshopping.jp/")
+            Assert.Equal(DialogResult.OK, ShowWith(f))
+        End Using
+        Assert.Contains("top=1", IO.File.ReadAllText(cookieFile))
+    End Sub
+
+    <Fact>
     Sub LoginFormWaitsOnTheLoginPageUntilContinue()
         Using f As New loginForm()
             f.seturl(Base & "login")

@@ -51,13 +51,23 @@ Public Class WebKitBrowser
                     Return
                 End If
                 client = Nothing
-                If e.Error IsNot Nothing Then
+                Dim html As String
+                Dim failed As WebException = TryCast(e.Error, WebException)
+                If e.Error Is Nothing Then
+                    html = e.Result
+                ElseIf failed IsNot Nothing AndAlso failed.Response IsNot Nothing Then
+                    ' An HTTP error still completes, with the page the server sent; only a load
+                    ' that fails raises Error.
+                    Using reader As New IO.StreamReader(failed.Response.GetResponseStream(), System.Text.Encoding.UTF8)
+                        html = reader.ReadToEnd()
+                    End Using
+                Else
                     RaiseEvent [Error](Me, New WebKitBrowserErrorEventArgs())
                     Return
                 End If
                 Url = CType(e.UserState, Uri)
                 RaiseEvent Navigating(Me, New WebBrowserNavigatingEventArgs(Url, ""))
-                page = e.Result
+                page = html
                 RaiseEvent Navigated(Me, New WebBrowserNavigatedEventArgs(Url))
                 RaiseEvent DocumentCompleted(Me, New WebBrowserDocumentCompletedEventArgs(Url))
             End Sub))

@@ -43,6 +43,12 @@ Public Class Engine
     ''' </summary>
     Public Function Load(handle As IntPtr, width As Integer, height As Integer) As Boolean
         owner = System.Windows.Forms.Control.FromHandle(handle)
+        ' Mono's WebBrowser.DocumentTitle stays "" until its Document getter has run for the page.
+        ' WebBrowser's constructor calls this, so this handler runs before the form's own.
+        Dim browser As System.Windows.Forms.WebBrowser = TryCast(owner, System.Windows.Forms.WebBrowser)
+        If browser IsNot Nothing Then
+            AddHandler browser.DocumentCompleted, Sub() browser.Document.ToString()
+        End If
         Return True
     End Function
 
