@@ -1,6 +1,3 @@
-Imports System.Runtime.InteropServices
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' A WebBrowser that is never shown. NavigateAndWait navigates and pumps messages until the page is
 ''' complete or the timeout, given in seconds, runs out. NavigateError comes from the IE control's
