@@ -6,6 +6,7 @@ Public Class SdModComTests
     ''' Runs sd_mod_com URL FILE and the rest of the arguments; returns FILE.status.
     ''' </summary>
     Private Function Download(url As String, rest As String) As String
+        IO.File.Delete(file & ".status")
         RunInTerminal(String.Format("sd_mod_com {0} {1} {2}", url, file, rest))
         Return IO.File.ReadAllText(file & ".status")
     End Function
@@ -29,6 +30,9 @@ Public Class SdModComTests
         RunInTerminal(String.Format("sd_mod_com -cookie {0}setcookie {1}", Base, file))
         Assert.Equal("id=42; path=/", IO.File.ReadAllText(file))
         Assert.Equal("4", IO.File.ReadAllText(file & ".status"))
+        RunInTerminal(String.Format("sd_mod_com -cookie {0}404 {1}", Base, file))
+        Assert.Equal("5", IO.File.ReadAllText(file & ".status"))
+        Assert.Equal("404", IO.File.ReadAllText(file & ".err"))
     End Sub
 
     <Fact>
@@ -80,5 +84,17 @@ Public Class SdModComTests
     Sub BrowserServerSavesThePageSentOverIpc()
         Assert.Equal("4", Download("__webk__" & Base & "slow", "20"))
         Assert.Contains("<body>/slow</body>", IO.File.ReadAllText(file))
+        ' A running server that has loaded a page once writes the next quick one before the watch would have begun.
+        Dim sv As Process = Start("sd_mod_sv")
+        Try
+            Dim page As String = "file://" & Path.Combine(dir, "in.html")
+            IO.File.WriteAllText(Path.Combine(dir, "in.html"), "<body>local</body>")
+            Thread.Sleep(5000)
+            Download("__webk__" & page, "5")
+            Assert.Equal("4", Download("__webk__" & page, "5"))
+            Assert.Equal("<body>local</body>", IO.File.ReadAllText(file))
+        Finally
+            sv.Kill()
+        End Try
     End Sub
 End Class

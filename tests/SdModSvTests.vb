@@ -11,6 +11,12 @@ Public Class SdModSvTests
                 Thread.Sleep(2000)
                 Assert.Equal("<html><head><title>page</title></head><body>/" & name & "</body></html>", IO.File.ReadAllText(Path.Combine(dir, name)))
             Next
+            ' A URL sent while a page loads is taken once that page is saved.
+            cli.SharedObject.SendURL(Base & "slow", Path.Combine(dir, "first"))
+            Assert.True(Tasks.Task.Run(Sub() cli.SharedObject.SendURL(Base & "one", Path.Combine(dir, "after"))).Wait(10000))
+            Thread.Sleep(2000)
+            Assert.Contains("/slow", IO.File.ReadAllText(Path.Combine(dir, "first")))
+            Assert.Contains("/one", IO.File.ReadAllText(Path.Combine(dir, "after")))
             cli.SharedObject.SendURL(Base & "slow", Path.Combine(dir, "slow"))
             cli.SharedObject.NaviStop()
             Thread.Sleep(4000)

@@ -83,6 +83,9 @@ Module Program
 		    sw.Restart()
 		    downcookie(ckurl, tmpfilename)
 		  else
+		    if args.Length < 3 then
+		      goto arg0
+		    end if
 		    url = args(1)
 		    tmpfilename = args(2)
         if args.Length > 3  Then
@@ -228,7 +231,13 @@ Module Program
       ' AWS URLs get one-second waits, stopping and resending the navigation each time, for up to
       ' ten tries. Other URLs get a single wait of the full timeout, e.g. 30 s is 30000 ms, and a
       ' timeout ends the process.
-      If url.IndexOf(aws_jp) > -1 then
+      ' Watching begins first: a write before the check is seen by it, a later one by the watcher.
+      fw.EnableRaisingEvents = True
+      If System.IO.File.Exists(file) Then
+        ' The server wrote the file before the watch began (it was deleted before the send).
+        wres.ChangeType = IO.WatcherChangeTypes.Created
+        wres.Name = fw.Filter
+      ElseIf url.IndexOf(aws_jp) > -1 then
         wres = fw.WaitForChanged(IO.WatcherChangeTypes.All, 1000)
         If wres.TimedOut Then
           cli.SharedObject.NaviStop()
@@ -475,17 +484,18 @@ Module Program
       Debug.Print("メッセージ:{0} コード:{1}", e.Error.Message, errorcode)
       applogput(string.Format("down error {0} , {1}",e.Error.Message , errorcode))
 #End If
+      outerror()
     Else
   		statuscode = 4
   		' With no Set-Cookie header this is Nothing, and the saved file is empty.
   		ck = downloadClient.ResponseHeaders(System.Net.HttpResponseHeader.SetCookie)
   		simplesave(tmpfilename,ck)
-      outstatus()
-      sw.Stop()
-      applogput("End   ... tool version 1.200 RunningTime: " & sw.ElapsedMilliseconds.ToString)
-      Debug.Print("RunningTime: {0}", sw.ElapsedMilliseconds)
-      System.Environment.Exit(0)
     End If
+    outstatus()
+    sw.Stop()
+    applogput("End   ... tool version 1.200 RunningTime: " & sw.ElapsedMilliseconds.ToString)
+    Debug.Print("RunningTime: {0}", sw.ElapsedMilliseconds)
+    System.Environment.Exit(0)
   End Sub
 
 	''' <summary>
@@ -573,9 +583,9 @@ Module Program
       End If
 
       Try
-        Dim srtmp As New IO.StreamWriter( logfile, true,System.Text.Encoding.GetEncoding("shift_jis"))
-        srtmp.Write("[" & Now & "] " & buffer2 & mes & vbCrLf)
-        srtmp.Close
+        Using srtmp As New IO.StreamWriter( logfile, true,System.Text.Encoding.GetEncoding("shift_jis"))
+          srtmp.Write("[" & Now & "] " & buffer2 & mes & vbCrLf)
+        End Using
         buffer2 = ""
       Catch ex As Exception
         buffer2 = "<<AFTER>> "
@@ -595,9 +605,9 @@ Module Program
     end If
     for x As Integer = 0 to 999
       Try
-        Dim srtmp As New IO.StreamWriter( sdlogdir & "\sdmod_desk.log", true,System.Text.Encoding.GetEncoding("shift_jis"))
-        srtmp.Write("[" & Now & "] " & buffer2 & mes & vbCrLf)
-        srtmp.Close
+        Using srtmp As New IO.StreamWriter( sdlogdir & "\sdmod_desk.log", true,System.Text.Encoding.GetEncoding("shift_jis"))
+          srtmp.Write("[" & Now & "] " & buffer2 & mes & vbCrLf)
+        End Using
         buffer2 = ""
       Catch ex As Exception
         buffer2 = "<<AFTER>> "
@@ -622,11 +632,11 @@ Module Program
 				If mkworkdir(path) = False then
 					Return False
 				End If			
-				Dim sw As New System.IO.StreamWriter(path, False, System.Text.Encoding.GetEncoding("shift_jis"))
-				'内容を書き込む
-				sw.Write(str)
-				'閉じる
-				sw.Close()
+				Using sw As New System.IO.StreamWriter(path, False, System.Text.Encoding.GetEncoding("shift_jis"))
+					'内容を書き込む
+					sw.Write(str)
+					'閉じる
+				End Using
 				applogput( "save ... " & path)
 				return True
 			Catch ex As Exception

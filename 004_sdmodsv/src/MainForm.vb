@@ -44,14 +44,14 @@ Public Partial Class MainForm
 	Public Sub ReceivedURL(url As String, path As String)
 		' cross thread
 		If InvokeRequired Then
-			Dim d As New delegate_ReceivedURL(AddressOf Me.ReceivedURL)
-			Invoke(d, url, path)
-		Else
 			' if single, not fork process, if block.
+			' It waits here, off the form's thread, where the page loading now can complete and unlock.
 	        While not singleload(navilock_sw, navilockFile)
 				System.Threading.Thread.Sleep(300)			
 			End While
-			
+			Dim d As New delegate_ReceivedURL(AddressOf Me.ReceivedURL)
+			Invoke(d, url, path)
+		Else
 			setpath(path)
 			Text = "navigate."
 	        urlBox.Text = url
@@ -139,9 +139,9 @@ Public Partial Class MainForm
         		
         		' https://docs.microsoft.com/ja-jp/dotnet/standard/io/how-to-write-text-to-a-file
         		Dim utf8nBOM As New UTF8Encoding(False)
-        		Dim sw As New StreamWriter(path, false, utf8nBOM)
-        		sw.Write(str)
-        		sw.Close()
+        		Using sw As New StreamWriter(path, false, utf8nBOM)
+        			sw.Write(str)
+        		End Using
         		Return True
         	Catch ex as Exception
         		Debug.Print("write error. {0}", retry)

@@ -10,9 +10,9 @@ Public Module Util
     ''' </summary>
     Public Sub applogput(mes As String)
         Try
-            Dim srtmp As New IO.StreamWriter(logfile, True, System.Text.Encoding.GetEncoding("shift_jis"))
-            srtmp.Write("[" & Now & "] " & mes & vbCrLf)
-            srtmp.Close()
+            Using srtmp As New IO.StreamWriter(logfile, True, System.Text.Encoding.GetEncoding("shift_jis"))
+                srtmp.Write("[" & Now & "] " & mes & vbCrLf)
+            End Using
         Catch ex As Exception
             Debug.Print("log error. {0}", ex.Message)
         End Try
@@ -27,9 +27,9 @@ Public Module Util
             If dir <> "" Then
                 IO.Directory.CreateDirectory(dir)
             End If
-            Dim sw As New IO.StreamWriter(path, False, System.Text.Encoding.GetEncoding("shift_jis"))
-            sw.Write(str)
-            sw.Close()
+            Using sw As New IO.StreamWriter(path, False, System.Text.Encoding.GetEncoding("shift_jis"))
+                sw.Write(str)
+            End Using
             applogput("save ... " & path)
             Return True
         Catch ex As Exception
