@@ -11,24 +11,9 @@ namespace ipclib
     /// </summary>
     public class IpcClient
     {
-        [global::System.Diagnostics.DebuggerBrowsable(global::System.Diagnostics.DebuggerBrowsableState.Never)]
-        private IpcSharedObject _SharedObject;
-
         private IpcClientChannel _channel;
 
-        public IpcSharedObject SharedObject
-        {
-            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-            get
-            {
-                return _SharedObject;
-            }
-            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-            set
-            {
-                _SharedObject = value;
-            }
-        }
+        public IpcSharedObject SharedObject { get; set; }
 
         public IpcClient()
         {
@@ -40,7 +25,7 @@ namespace ipclib
 
             // GetObject only builds a proxy; nothing contacts the server until the first call, so
             // a missing server shows up then, not here.
-            _SharedObject = Activator.GetObject(typeof(IpcSharedObject), string.Format("ipc://{0}/{1}", "sd_srv", "sd_cli")) as IpcSharedObject;
+            SharedObject = Activator.GetObject(typeof(IpcSharedObject), string.Format("ipc://{0}/{1}", "sd_srv", "sd_cli")) as IpcSharedObject;
         }
     }
 }

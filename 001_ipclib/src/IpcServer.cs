@@ -8,24 +8,9 @@ namespace ipclib
 {
     public class IpcServer
     {
-        [global::System.Diagnostics.DebuggerBrowsable(global::System.Diagnostics.DebuggerBrowsableState.Never)]
-        private IpcSharedObject _SharedObject;
-
         private IpcServerChannel _channel;
 
-        public IpcSharedObject SharedObject
-        {
-            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-            get
-            {
-                return _SharedObject;
-            }
-            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-            set
-            {
-                _SharedObject = value;
-            }
-        }
+        public IpcSharedObject SharedObject { get; set; }
 
         public IpcServer()
         {
@@ -40,10 +25,10 @@ namespace ipclib
             // secured (on .NET); Mono's Ipc channels are not ISecurableChannel.
             ChannelServices.RegisterChannel(_channel, (object)_channel is ISecurableChannel);
 
-            _SharedObject = new IpcSharedObject();
+            SharedObject = new IpcSharedObject();
             // Publishes this single instance under the URI "sd_cli"; every client shares it, and
             // any events raised run in the server process.
-            RemotingServices.Marshal(_SharedObject, "sd_cli", typeof(IpcSharedObject));
+            RemotingServices.Marshal(SharedObject, "sd_cli", typeof(IpcSharedObject));
         }
     }
 }

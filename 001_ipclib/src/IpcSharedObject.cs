@@ -9,64 +9,23 @@ namespace ipclib
     [Serializable]
     public class IpcSharedObject : MarshalByRefObject
     {
-        public delegate void ReceivedMessageEventHandler(string messsage);
+        public delegate void ReceivedMessageEventHandler(string message);
 
-        private ReceivedMessageEventHandler ReceivedMessageEvent;
+        public event ReceivedMessageEventHandler ReceivedMessage;
 
         public delegate void ReceivedURLEventHandler(string url, string path);
 
-        private ReceivedURLEventHandler ReceivedURLEvent;
+        public event ReceivedURLEventHandler ReceivedURL;
 
         public delegate void navigationStopEventHandler();
 
-        private navigationStopEventHandler navigationStopEvent;
-
-        [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-        public IpcSharedObject()
-        {
-        }
+        public event navigationStopEventHandler navigationStop;
 
         public void SendMessage(string message)
         {
-            // Copying the field first means a handler removed on another thread between the null
+            // ?. reads the handler once, so a handler removed on another thread between the null
             // check and the call cannot cause a null call.
-            var ReceivedMessageEventHandler_local = ReceivedMessageEvent;
-            if (ReceivedMessageEventHandler_local != null)
-                ReceivedMessageEventHandler_local(message);
-        }
-
-        public event ReceivedMessageEventHandler ReceivedMessage
-        {
-            // Synchronized locks on the instance, so adds and removes from different threads
-            // cannot lose a handler when they combine at the same time.
-            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-            [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-            add
-            {
-                ReceivedMessageEvent = (ReceivedMessageEventHandler)global::System.Delegate.Combine(ReceivedMessageEvent, value);
-            }
-            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-            [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-            remove
-            {
-                ReceivedMessageEvent = (ReceivedMessageEventHandler)global::System.Delegate.Remove(ReceivedMessageEvent, value);
-            }
-        }
-
-        public event ReceivedURLEventHandler ReceivedURL
-        {
-            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-            [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-            add
-            {
-                ReceivedURLEvent = (ReceivedURLEventHandler)global::System.Delegate.Combine(ReceivedURLEvent, value);
-            }
-            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-            [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-            remove
-            {
-                ReceivedURLEvent = (ReceivedURLEventHandler)global::System.Delegate.Remove(ReceivedURLEvent, value);
-            }
+            ReceivedMessage?.Invoke(message);
         }
 
         /// <summary>
@@ -74,32 +33,12 @@ namespace ipclib
         /// </summary>
         public void SendURL(string url, string path)
         {
-            var ReceivedURLEventHandler_local = ReceivedURLEvent;
-            if (ReceivedURLEventHandler_local != null)
-                ReceivedURLEventHandler_local(url, path);
-        }
-
-        public event navigationStopEventHandler navigationStop
-        {
-            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-            [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-            add
-            {
-                navigationStopEvent = (navigationStopEventHandler)global::System.Delegate.Combine(navigationStopEvent, value);
-            }
-            [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
-            [global::System.Runtime.CompilerServices.MethodImpl(global::System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
-            remove
-            {
-                navigationStopEvent = (navigationStopEventHandler)global::System.Delegate.Remove(navigationStopEvent, value);
-            }
+            ReceivedURL?.Invoke(url, path);
         }
 
         public void NaviStop()
         {
-            var navigationStopEventHandler_local = navigationStopEvent;
-            if (navigationStopEventHandler_local != null)
-                navigationStopEventHandler_local();
+            navigationStop?.Invoke();
         }
 
         /// <summary>
