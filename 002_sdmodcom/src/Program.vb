@@ -44,7 +44,7 @@ Module Program
 	''' </summary>
 	Friend errorcode As String = "100"
 	Private htmlsource As String = ""
-	private buffer2 as string
+	private logprefix as string
 	private ck as string = ""
 
 	Private cli As IpcClient
@@ -66,7 +66,7 @@ Module Program
 		      logfile = args(2)
 		    end if
 		    outversion()
-		    applogput("End   ... tool version 1.200")
+		    applogput("End   ... tool version " & version)
 		    ' Version mode writes version.dat and ends without waiting for a key.
 		    System.Environment.Exit(0)
 		  elseif args(1) = "-cookie" then
@@ -116,10 +116,10 @@ Module Program
         ' The URL prefix picks the backend: __webb__ for the hidden browser, __webk__ for the
         ' browser server, anything else for WebClientEx. The prefix is stripped before use.
         if url.StartsWith(Head_webb) Then
-          dim url2 As String = Text.RegularExpressions.Regex.Replace(url, "^__webb__", "")
+          dim url2 As String = Regex.Replace(url, "^" & Head_webb, "")
           webbDown(url2, tmpfilename)
         elseif url.StartsWith(Head_webk) Then
-          dim url2 As String = Text.RegularExpressions.Regex.Replace(url, "^__webk__", "")
+          dim url2 As String = Regex.Replace(url, "^" & Head_webk, "")
           webkDown(url2, tmpfilename)
         else
           down(url, tmpfilename)
@@ -270,8 +270,8 @@ Module Program
       End Select
       statuscode = 4
       outstatus()
-      Console.WriteLine("End   ... tool version 1.200 RunningTime: " & sw.ElapsedMilliseconds.ToString)
-      applogput("End   ... tool version 1.200 RunningTime: " & sw.ElapsedMilliseconds.ToString)
+      Console.WriteLine("End   ... tool version " & version & " RunningTime: " & sw.ElapsedMilliseconds.ToString)
+      applogput("End   ... tool version " & version & " RunningTime: " & sw.ElapsedMilliseconds.ToString)
       Debug.Print("RunningTime: {0}", sw.ElapsedMilliseconds)
       ' Any change ends the process, so the loop only repeats through the AWS timeout branch.
       System.Environment.Exit(0)
@@ -305,7 +305,7 @@ Module Program
     End If
     outstatus()
     sw.Stop()
-    applogput("End   ... tool version 1.200 RunningTime: " & sw.ElapsedMilliseconds.ToString)
+    applogput("End   ... tool version " & version & " RunningTime: " & sw.ElapsedMilliseconds.ToString)
     Debug.Print("RunningTime: {0}", sw.ElapsedMilliseconds)
     System.Environment.Exit(0)
   End sub
@@ -435,7 +435,7 @@ Module Program
 		End If
     outstatus()
     sw.Stop()
-    applogput("End   ... tool version 1.200 RunningTime: " & sw.ElapsedMilliseconds.ToString)
+    applogput("End   ... tool version " & version & " RunningTime: " & sw.ElapsedMilliseconds.ToString)
 		Debug.Print("RunningTime: {0}", sw.ElapsedMilliseconds)
     System.Environment.Exit(0)
 	End Sub
@@ -493,7 +493,7 @@ Module Program
     End If
     outstatus()
     sw.Stop()
-    applogput("End   ... tool version 1.200 RunningTime: " & sw.ElapsedMilliseconds.ToString)
+    applogput("End   ... tool version " & version & " RunningTime: " & sw.ElapsedMilliseconds.ToString)
     Debug.Print("RunningTime: {0}", sw.ElapsedMilliseconds)
     System.Environment.Exit(0)
   End Sub
@@ -571,7 +571,7 @@ Module Program
   ''' <summary>
   ''' Appends one line in Shift_JIS. If logfile has no folder part or its folder is missing, the
   ''' line goes to the desktop log instead. A failed write is retried up to 1000 times with no
-  ''' delay, and the line that finally succeeds is prefixed "&lt;&lt;AFTER&gt;&gt; ". buffer2 is
+  ''' delay, and the line that finally succeeds is prefixed "&lt;&lt;AFTER&gt;&gt; ". logprefix is
   ''' shared with Desktoplog.
   ''' </summary>
   public sub applogput(mes as String)
@@ -584,11 +584,11 @@ Module Program
 
       Try
         Using srtmp As New IO.StreamWriter( logfile, true,System.Text.Encoding.GetEncoding("shift_jis"))
-          srtmp.Write("[" & Now & "] " & buffer2 & mes & vbCrLf)
+          srtmp.Write("[" & Now & "] " & logprefix & mes & vbCrLf)
         End Using
-        buffer2 = ""
+        logprefix = ""
       Catch ex As Exception
-        buffer2 = "<<AFTER>> "
+        logprefix = "<<AFTER>> "
         Continue For
       End Try
       Exit For
@@ -606,11 +606,11 @@ Module Program
     for x As Integer = 0 to 999
       Try
         Using srtmp As New IO.StreamWriter( sdlogdir & "\sdmod_desk.log", true,System.Text.Encoding.GetEncoding("shift_jis"))
-          srtmp.Write("[" & Now & "] " & buffer2 & mes & vbCrLf)
+          srtmp.Write("[" & Now & "] " & logprefix & mes & vbCrLf)
         End Using
-        buffer2 = ""
+        logprefix = ""
       Catch ex As Exception
-        buffer2 = "<<AFTER>> "
+        logprefix = "<<AFTER>> "
         Continue For
       End Try
       Exit For
