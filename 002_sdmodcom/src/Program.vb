@@ -56,7 +56,6 @@ Module Program
 	<STAThread()>
 	Sub Main()
 		Dim args() As String
-		dim tmpdir as String
 		Dim url As String
 		' Index 0 is the executable path, so the first user argument is args(1).
 		args = System.Environment.GetCommandLineArgs
